@@ -16,11 +16,7 @@ Public Class PageTests
 
     Private Shared Sub Exec(ByVal db As String, ByVal sql As String, ByVal ParamArray values() As Object)
         Using conn As MySqlConnection = Connect(db)
-            Dim cmd As New MySqlCommand(sql, conn)
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            cmd.ExecuteNonQuery()
+            Call New CDBUtil().List(sql, conn, values)
         End Using
     End Sub
 
