@@ -3,7 +3,7 @@ Imports POSMySQL.POSControl
 
 Namespace ClsWebInventory
     Public Class Vendor_Data
-        Public VendorCode, VendorName, VendorAddress2, VendorCity, VendorProvinceName, VendorZipCode, VendorTelephone, VendorFax As String
+        Public VendorCode, VendorName, VendorAddress1, VendorAddress2, VendorCity, VendorProvinceName, VendorZipCode, VendorTelephone, VendorFax As String
         Public VendorTermOfPayment, VendorCreditDay As Integer
     End Class
 

@@ -71,7 +71,7 @@ Partial Class Inventory_Report_CRReportTransferDocument
 
     Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
         If Request.QueryString("LangID") = 1 Then
-            If Request.QueryString("viewRPT") = 1 Then
+            If Request.QueryString("viewRPT") = 1 Or Request.QueryString("viewRPT") = 3 Then
                 crPath = Server.MapPath("..\Report\CRTransferDocument-EN.rpt")
             Else
                 crPath = Server.MapPath("..\Report\CRTransferRefRequestDocument-EN.rpt")
@@ -157,7 +157,7 @@ Partial Class Inventory_Report_CRReportTransferDocument
                         End If
 
                     Catch ex As Exception
-
+                        objInv = New POSInventoryPOROModule.POSInventoryPOROModule(objDB, objCnn, staffID, InvId, langID)
                     End Try
 
                 End If
@@ -170,14 +170,17 @@ Partial Class Inventory_Report_CRReportTransferDocument
             If LoadNewDocument(Request.QueryString("DocumentShopID"), Request.QueryString("DocumentID"), 0, 0, strResultText) = True Then
                 Dim dsData As DataSet = GenarateDataset()
 
-                Dim rptDoc As New ReportDocument
-                CrReport.Visible = False
-                rptDoc.Load(crPath)
-                rptDoc.SetDataSource(dsData)
-                rptDoc.ExportToHttpResponse(ExportFormatType.PortableDocFormat, Response, False, "Document")
+                Using rptDoc As New ReportDocument
+                    CrReport.Visible = False
+                    rptDoc.Load(crPath)
+                    rptDoc.SetDataSource(dsData)
+                    rptDoc.ExportToHttpResponse(ExportFormatType.PortableDocFormat, Response, False, "Document")
+                End Using
+            Else
+                Response.Write(Server.HtmlEncode(strResultText))
             End If
         Catch ex As Exception
-
+            Response.Write(Server.HtmlEncode(ex.Message))
         End Try
     End Sub
 
@@ -285,6 +288,7 @@ Partial Class Inventory_Report_CRReportTransferDocument
             drDocHeader("VendorCode") = venData.VendorCode
             drDocHeader("VendorName") = venData.VendorName
             Dim address As String = ""
+            address = address & "  " & venData.VendorAddress1.Replace(";", " ")
             address = address & "  " & venData.VendorAddress2.Replace(";", " ")
             address = address & "  " & venData.VendorCity.Replace(";", " ")
             address = address & "  " & venData.VendorProvinceName.Replace(";", " ")

@@ -6,7 +6,7 @@ CREATE TABLE IF NOT EXISTS CompanyProfile (ProductLevelID INT PRIMARY KEY, Compa
   CompanyFax VARCHAR(50), CompanyTaxID VARCHAR(20));
 CREATE TABLE IF NOT EXISTS Staffs (StaffID INT PRIMARY KEY, StaffFirstName VARCHAR(100), StaffLastName VARCHAR(100));
 -- VendorTermOfPayment: 1 cash, else credit
-CREATE TABLE IF NOT EXISTS Vendors (VendorID INT PRIMARY KEY, VendorCode VARCHAR(20), VendorName VARCHAR(200), VendorAddress2 VARCHAR(200),
+CREATE TABLE IF NOT EXISTS Vendors (VendorID INT PRIMARY KEY, VendorCode VARCHAR(20), VendorName VARCHAR(200), VendorAddress1 VARCHAR(200), VendorAddress2 VARCHAR(200),
   VendorCity VARCHAR(100), VendorProvinceName VARCHAR(100), VendorZipCode VARCHAR(10), VendorTelephone VARCHAR(50), VendorFax VARCHAR(50),
   VendorTermOfPayment INT, VendorCreditDay INT);
 -- OnlineMode: 1 when documents of the type are read online from the head office

@@ -7,6 +7,7 @@ Imports Xunit
 'Needs the page served by start.sh; each test puts in its own rows
 Public Class PageTests
     Private Shared ReadOnly rnd As New Random()
+    Private Const Url As String = "http://127.0.0.1:8088/Inventory/Report/CRReportTransferDocument.aspx?DocumentShopID=1&"
 
     Private Shared Function Connect(ByVal db As String) As MySqlConnection
         Dim conn As New MySqlConnection("Server=127.0.0.1;Database=" & db & ";Uid=inventory;Pwd=inventory;CharSet=utf8mb4")
@@ -23,7 +24,7 @@ Public Class PageTests
     'A working document of shop 1 in db, two lines, one with a discount; its vendor, staff, inventory, type, department and company in this shop's database
     Private Shared Function NewDocument(ByVal db As String) As Integer
         Dim id As Integer = rnd.Next(1000, 1000000000)
-        Exec("inventory", "INSERT INTO Vendors VALUES (@p0,@p1,@p2,'9 Rd;Lane','Mueang','Chiang Mai','50000','053111','053222',2,30);" &
+        Exec("inventory", "INSERT INTO Vendors VALUES (@p0,@p1,@p2,'Moo 1','9 Rd;Lane','Mueang','Chiang Mai','50000','053111','053222',2,30);" &
              "INSERT INTO Staffs VALUES (@p0,@p3,'Jaidee'); INSERT INTO ProductLevel VALUES (@p0,@p4);" &
              "INSERT INTO DocumentType VALUES (@p0,@p5,0); INSERT INTO Department VALUES (@p6,@p7);" &
              "REPLACE INTO CompanyProfile VALUES (1,@p8,'1 Road','Soi 2','Bangkok','10110','021234567','021234568','TAX123')",
@@ -37,7 +38,7 @@ Public Class PageTests
 
     'The page's PDF as text, or Nothing when no PDF comes back
     Private Shared Function PdfText(ByVal query As String) As String
-        Dim bytes() As Byte = New WebClient().DownloadData("http://127.0.0.1:8088/Inventory/Report/CRReportTransferDocument.aspx?DocumentShopID=1&" & query)
+        Dim bytes() As Byte = New WebClient().DownloadData(Url & query)
         If Text.Encoding.ASCII.GetString(bytes, 0, 4) <> "%PDF" Then Return Nothing
         Dim file As String = IO.Path.GetTempFileName()
         IO.File.WriteAllBytes(file, bytes)
@@ -64,9 +65,10 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub ThaiTransferToDepartmentShowsTypeAndDepartment()
+    Public Sub TransferToDepartmentShowsTheDepartmentInBothLanguages()
         Dim id As Integer = NewDocument("inventory")
         AssertShows(PdfText("LangID=2&viewRPT=3&InvenID=1&DocumentID=" & id), "CRTransferDocument-TH.rpt", "DocumentTypeName: ใบโอน" & id, "ToInventoryName: แผนก" & id)
+        AssertShows(PdfText("LangID=1&viewRPT=3&InvenID=1&DocumentID=" & id), "CRTransferDocument-EN.rpt", "ToInventoryName: แผนก" & id)
     End Sub
 
     <Fact>
@@ -83,8 +85,10 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub UnknownDocumentSendsNoPdf()
-        Assert.Null(PdfText("LangID=1&viewRPT=1&InvenID=1&DocumentID=" & NewDocument("inventory_hq")))
+    Public Sub UnknownDocumentSendsNoPdfButSaysSo()
+        Dim query As String = "LangID=1&viewRPT=1&InvenID=1&DocumentID=" & NewDocument("inventory_hq")
+        Assert.Null(PdfText(query))
+        Assert.StartsWith("Data not found", New WebClient().DownloadString(Url & query))
     End Sub
 
     <Fact>

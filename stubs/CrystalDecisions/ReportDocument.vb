@@ -10,6 +10,7 @@ Imports PdfSharp.Pdf
 
 Namespace CrystalDecisions.CrystalReports.Engine
     Public Class ReportDocument
+        Implements IDisposable
         Private reportName As String
         Private dataSource As DataSet
 
@@ -57,6 +58,11 @@ Namespace CrystalDecisions.CrystalReports.Engine
             response.Flush()
             response.SuppressContent = True
             HttpContext.Current.ApplicationInstance.CompleteRequest()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            reportName = Nothing
+            dataSource = Nothing
         End Sub
     End Class
 
