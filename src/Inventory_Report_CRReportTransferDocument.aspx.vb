@@ -168,7 +168,7 @@ Partial Class Inventory_Report_CRReportTransferDocument
 
             docData = New Document_Data
             If LoadNewDocument(Request.QueryString("DocumentShopID"), Request.QueryString("DocumentID"), 0, 0, strResultText) = True Then
-                Dim dsData As DataSet = GenarateDataset()
+                Dim dsData As DataSet = GenerateDataset()
 
                 Using rptDoc As New ReportDocument
                     CrReport.Visible = False
@@ -194,8 +194,8 @@ Partial Class Inventory_Report_CRReportTransferDocument
     End Function
 #End Region
 
-#Region "GenarateDataset"
-    Public Function GenarateDataset() As DataSet
+#Region "GenerateDataset"
+    Public Function GenerateDataset() As DataSet
         Dim dsData As New DataSet
 
         Dim dtDocHeader As New DataTable
