@@ -128,8 +128,7 @@ Partial Class Inventory_Report_CRReportTransferDocument
 
             Dim CheckOpenDB As Boolean
             If chkShop = 1 Then
-                Dim lstIP As New List(Of IPConnection_Data)
-                lstIP = Shops.GetIPConnection(objDB, objCnn, 1, strResultText)
+                Dim lstIP As List(Of IPConnection_Data) = Shops.GetIPConnection(objDB, objCnn, 1, strResultText)
 
                 If DocumentTypeID = 17 Or DocumentTypeID = 1002 Then
                     CheckOnlineMode = Documents.CheckRequestOnlineMode(objDB, objCnn, DocumentTypeID)
@@ -330,8 +329,7 @@ Partial Class Inventory_Report_CRReportTransferDocument
 
         If Request.QueryString("viewRPT") = 3 Then
             'get From DB
-            Dim dt As New DataTable
-            dt = objDB.List("SELECT * FROM Department WHERE departmentcode='" & MySqlHelper.EscapeString(docData.InvoiceRef & "") & "'", objCnn)
+            Dim dt As DataTable = objDB.List("SELECT * FROM Department WHERE departmentcode='" & MySqlHelper.EscapeString(docData.InvoiceRef & "") & "'", objCnn)
             If dt.Rows.Count > 0 Then
                 If Not IsDBNull(dt.Rows(0)("departmentname")) Then
                     drDocHeader("ToInventoryName") = dt.Rows(0)("departmentname")
@@ -412,11 +410,11 @@ Partial Class Inventory_Report_CRReportTransferDocument
                 Dim row As DataRow
                 row = dtDocDetail.NewRow
                 row("No") = i + 1
-                row("MaterialCode") = docData.DocDetailList(i).MaterialCode.ToString
-                row("MaterialName") = docData.DocDetailList(i).MaterialName.ToString
+                row("MaterialCode") = docData.DocDetailList(i).MaterialCode
+                row("MaterialName") = docData.DocDetailList(i).MaterialName
                 row("Amount") = docData.DocDetailList(i).Amount
                 row("PricePerUnit") = docData.DocDetailList(i).PricePerUnit
-                row("UnitName") = docData.DocDetailList(i).UnitName.ToString
+                row("UnitName") = docData.DocDetailList(i).UnitName
                 row("MaterialDiscount") = docData.DocDetailList(i).MaterialDiscount
                 row("MaterialVAT") = docData.DocDetailList(i).MaterialVAT
                 row("MaterialNetPrice") = docData.DocDetailList(i).MaterialNetPrice
